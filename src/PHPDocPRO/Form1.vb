@@ -1,7 +1,7 @@
 Imports System.IO
 Namespace PHPDocPRO
 Public Class Form1
-	Public projectSaveLocation As String = "C:\phpdoc"
+	Public projectSaveLocation As String = If(Environment.GetEnvironmentVariable("PHPDOC_SAVE_LOCATION"), "C:\phpdoc")
 
 	Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 		' Centres over all monitors combined.
@@ -12,7 +12,7 @@ Public Class Form1
 		For Each s As String In files
 			' Each file's name, less the folder prefix and ".txt", is a project name; step2 writes
 			' files under this same naming, so the two must stay in step.
-			s = s.Replace(projectSaveLocation & "\", "").Replace(".txt", "")
+			s = Path.GetFileName(s).Replace(".txt", "")
 			projectList.Items.Add(s)
 		Next
         Label3.Text = ""

@@ -3,7 +3,7 @@ Imports System.IO
 
 Namespace PHPDocPRO
 Public Class Form2
-    Dim projectSaveLocation As String = "C:\phpdoc"
+    Dim projectSaveLocation As String = If(Environment.GetEnvironmentVariable("PHPDOC_SAVE_LOCATION"), "C:\phpdoc")
     Dim folders As New ArrayList
     Dim files As New ArrayList
     Dim foldersReaded As New ArrayList
@@ -346,7 +346,7 @@ Public Class Form2
     ''' created first if missing.
     ''' </summary>
     Private Sub makeCopy(fileToCopy As String, sDestination As String)
-        Dim newFolder As String = Replace(fileToCopy, "\" & baseName(fileToCopy), "")
+        Dim newFolder As String = fileToCopy.Remove(fileToCopy.Length - baseName(fileToCopy).Length - 1)
         newFolder = Replace(newFolder, folderLocation, "")
         Dim createFolder As String = ""
         For Each folderName In newFolder.Split("\")
@@ -366,10 +366,10 @@ Public Class Form2
         End If
     End Sub
     ''' <summary>
-    ''' Returns the text after the last '\'. A string with no '\' is returned whole.
+    ''' Returns the text after the last '\' or '/'. A string with neither is returned whole.
     ''' </summary>
     Private Function baseName(ByVal fullName) As String
-        Dim pathParts = Split(fullName, "\")
+        Dim pathParts = Split(Replace(fullName, "/", "\"), "\")
         Return pathParts(pathParts.Length - 1)
     End Function
     Private Sub createDocument_Click(sender As Object, e As EventArgs) Handles createDocument.Click

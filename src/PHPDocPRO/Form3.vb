@@ -317,7 +317,7 @@ Public Class Form3
 
         ' Gives the folder relative to folderLocation. For example, C:\proj\src\a.php under
         ' C:\proj gives \src, so the copy goes to sDestination\src\a.php.
-        Dim fileLocation As String = Replace(fileToCopy, "\" & baseName(fileToCopy), "")
+        Dim fileLocation As String = fileToCopy.Remove(fileToCopy.Length - baseName(fileToCopy).Length - 1)
         fileLocation = Replace(fileLocation, folderLocation, "")
 
         Dim fullpath As String = ""
@@ -336,7 +336,7 @@ Public Class Form3
 
     Private Function baseName(ByVal fullName) As String
 
-        Dim getBase As String() = Split(fullName, "\")
+        Dim getBase As String() = Split(Replace(fullName, "/", "\"), "\")
         Dim [myBase] As String = getBase(getBase.Length - 1)
 
         baseName = [myBase]

@@ -321,12 +321,12 @@ Public Class phpdocCreator
         Return content
     End Function
     ''' <summary>
-    ''' This returns the text after the last backslash. Example: "C:\p\lib\a.php" gives "a.php", and
+    ''' This returns the text after the last backslash or slash. Example: "C:\p\lib\a.php" gives "a.php", and
     ''' a path ending in "\" gives an empty string.
     ''' </summary>
     Private Function baseName(ByVal fullName) As String
         Dim returnMe As String
-        Dim basePart() As String = Split(fullName, "\")
+        Dim basePart() As String = Split(Replace(fullName, "/", "\"), "\")
         returnMe = basePart(basePart.Length - 1)
         Return returnMe
     End Function

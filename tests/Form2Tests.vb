@@ -1,0 +1,100 @@
+Public Class Form2Tests
+    Private Shared Function Names(nodes As TreeNodeCollection) As String()
+        Return nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray()
+    End Function
+
+    Private Shared Function NodeAt(form As Form2, ParamArray names As String()) As TreeNode
+        Dim nodes As TreeNodeCollection = form.TreeView1.Nodes
+        Dim node As TreeNode = Nothing
+        For Each name In names
+            node = nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = name)
+            nodes = node.Nodes
+        Next
+        Return node
+    End Function
+
+    <Fact>
+    Public Sub OpeningAProjectMakesItsFoldersAndShowsTheTree()
+        Dim project As New TestProject()
+        Using form As New Form2 With {.projectName = "shop"}
+            form.Show()
+            Assert.True(File.Exists(project.PathOf("PHPDoc", "images", "plus.png")))
+            Assert.True(File.Exists(project.PathOf("PHPDoc", "images", "minus.png")))
+            Assert.True(Directory.Exists(project.PathOf("PHPDoc", "files")))
+            Assert.True(Directory.Exists(project.PathOf("PHPDoc", "orig", Date.Now.ToString("dd.MM.yyyy"))))
+            Assert.Equal({"lib", "index.php", "PHPDoc Source Files"}, Names(form.TreeView1.Nodes))
+            Assert.Equal({"sub"}, Names(NodeAt(form, "lib").Nodes))
+            Assert.Equal({"Index", "Document header", "Document", "Menus", "Script"}, Names(NodeAt(form, "PHPDoc Source Files").Nodes))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExpandingAFolderAddsItsPhpFilesOnce()
+        Dim project As New TestProject()
+        Using form As New Form2 With {.projectName = "shop"}
+            form.Show()
+            Dim folder = NodeAt(form, "lib")
+            For i = 1 To 2
+                folder.Expand()
+                folder.Collapse()
+            Next
+            Assert.Equal({"sub", "Shop.php"}, Names(folder.Nodes))
+            Assert.Equal({"util.php"}, Names(NodeAt(form, "lib", "sub").Nodes))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SelectingAPhpFileListsItsDeclarationsAsLinks()
+        Dim project As New TestProject()
+        Using form As New Form2 With {.projectName = "shop"}
+            form.Show()
+            NodeAt(form, "lib").Expand()
+            form.TreeView1.SelectedNode = NodeAt(form, "lib", "Shop.php")
+            Dim links = form.Panel1.Controls.Cast(Of LinkLabel)().ToArray()
+            Assert.Equal({"class Shop ", "var $items", "private var $total", "public function add($name, $price) ", "private function recount() "},
+                         links.Select(Function(l) l.Text).ToArray())
+            Assert.Equal({18, 51, 84, 117, 150}, links.Select(Function(l) l.Top).ToArray())
+            Assert.Equal({Color.Black, Color.Black, Color.Red, Color.Black, Color.Red}, links.Select(Function(l) l.LinkColor).ToArray())
+            Assert.False(form.btnSave.Visible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AFileWithoutDeclarationsOpensInTheEditorAndSaveBacksItUp()
+        Dim project As New TestProject()
+        Dim util As String = project.PathOf("lib", "sub", "util.php")
+        Dim backup As String = project.PathOf("PHPDoc", "orig", Date.Now.ToString("dd.MM.yyyy"), "lib", "sub", "util.php")
+        Using form As New Form2 With {.projectName = "shop"}
+            form.Show()
+            form.TreeView1.SelectedNode = NodeAt(form, "PHPDoc Source Files", "Index")
+            Assert.Contains("{projectName}", form.RichTextBox1.Text)
+            NodeAt(form, "lib").Expand()
+            form.TreeView1.SelectedNode = NodeAt(form, "lib", "sub", "util.php")
+            Assert.True(form.btnSave.Visible)
+            Assert.Equal("<?php|$x = 1;|", Join(form.RichTextBox1.Lines, "|"))
+            For Each edited In {"first", "second"}
+                form.RichTextBox1.Text = edited
+                form.btnSave.PerformClick()
+            Next
+            Assert.Equal("second", File.ReadAllText(util))
+            Assert.Equal("<?php" & vbLf & "$x = 1;" & vbLf, File.ReadAllText(backup))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ClickingALinkOpensForm3OnThatLine()
+        Dim project As New TestProject()
+        Using form As New Form2 With {.projectName = "shop"}
+            form.Show()
+            NodeAt(form, "lib").Expand()
+            form.TreeView1.SelectedNode = NodeAt(form, "lib", "Shop.php")
+            Dim link = form.Panel1.Controls.Cast(Of LinkLabel)().Single(Function(l) l.Text.StartsWith("public function"))
+            Dim opened As Form3 = Nothing
+            TestProject.WhenModal(Of Form3)(Sub(f) opened = f)
+            GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(link, {EventArgs.Empty})
+            opened.Dispose()
+            Assert.Equal({project.PathOf("lib", "Shop.php"), "public function add($name, $price) {", "    public function add($name, $price) {", project.Folder, "* Adds an item."},
+                         {opened.fileName, opened.fileLineString, opened.fileLineStringPure, opened.folderLocation, opened.RichTextBox1.Lines(1)})
+        End Using
+    End Sub
+End Class
