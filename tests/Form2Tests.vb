@@ -13,11 +13,23 @@ Public Class Form2Tests
         Return node
     End Function
 
+    ''' <summary>
+    ''' Opens the project "shop" and, where a node is named, expands lib and selects it.
+    ''' </summary>
+    Private Shared Function Open(ParamArray selected As String()) As Form2
+        Dim form As New Form2 With {.projectName = "shop"}
+        form.Show()
+        If selected.Length > 0 Then
+            NodeAt(form, "lib").Expand()
+            form.TreeView1.SelectedNode = NodeAt(form, selected)
+        End If
+        Return form
+    End Function
+
     <Fact>
     Public Sub OpeningAProjectMakesItsFoldersAndShowsTheTree()
         Dim project As New TestProject()
-        Using form As New Form2 With {.projectName = "shop"}
-            form.Show()
+        Using form = Open()
             Assert.True(File.Exists(project.PathOf("PHPDoc", "images", "plus.png")))
             Assert.True(File.Exists(project.PathOf("PHPDoc", "images", "minus.png")))
             Assert.True(Directory.Exists(project.PathOf("PHPDoc", "files")))
@@ -31,8 +43,7 @@ Public Class Form2Tests
     <Fact>
     Public Sub ExpandingAFolderAddsItsPhpFilesOnce()
         Dim project As New TestProject()
-        Using form As New Form2 With {.projectName = "shop"}
-            form.Show()
+        Using form = Open()
             Dim folder = NodeAt(form, "lib")
             For i = 1 To 2
                 folder.Expand()
@@ -46,10 +57,7 @@ Public Class Form2Tests
     <Fact>
     Public Sub SelectingAPhpFileListsItsDeclarationsAsLinks()
         Dim project As New TestProject()
-        Using form As New Form2 With {.projectName = "shop"}
-            form.Show()
-            NodeAt(form, "lib").Expand()
-            form.TreeView1.SelectedNode = NodeAt(form, "lib", "Shop.php")
+        Using form = Open("lib", "Shop.php")
             Dim links = form.Panel1.Controls.Cast(Of LinkLabel)().ToArray()
             Assert.Equal({"class Shop ", "var $items", "private var $total", "public function add($name, $price) ", "private function recount() "},
                          links.Select(Function(l) l.Text).ToArray())
@@ -64,11 +72,8 @@ Public Class Form2Tests
         Dim project As New TestProject()
         Dim util As String = project.PathOf("lib", "sub", "util.php")
         Dim backup As String = project.PathOf("PHPDoc", "orig", Date.Now.ToString("dd.MM.yyyy"), "lib", "sub", "util.php")
-        Using form As New Form2 With {.projectName = "shop"}
-            form.Show()
-            form.TreeView1.SelectedNode = NodeAt(form, "PHPDoc Source Files", "Index")
+        Using form = Open("PHPDoc Source Files", "Index")
             Assert.Contains("{projectName}", form.RichTextBox1.Text)
-            NodeAt(form, "lib").Expand()
             form.TreeView1.SelectedNode = NodeAt(form, "lib", "sub", "util.php")
             Assert.True(form.btnSave.Visible)
             Assert.Equal("<?php|$x = 1;|", Join(form.RichTextBox1.Lines, "|"))
@@ -84,10 +89,7 @@ Public Class Form2Tests
     <Fact>
     Public Sub ClickingALinkOpensForm3OnThatLine()
         Dim project As New TestProject()
-        Using form As New Form2 With {.projectName = "shop"}
-            form.Show()
-            NodeAt(form, "lib").Expand()
-            form.TreeView1.SelectedNode = NodeAt(form, "lib", "Shop.php")
+        Using form = Open("lib", "Shop.php")
             Dim link = form.Panel1.Controls.Cast(Of LinkLabel)().Single(Function(l) l.Text.StartsWith("public function"))
             Dim opened As Form3 = Nothing
             TestProject.WhenModal(Of Form3)(Sub(f) opened = f)
