@@ -5,7 +5,7 @@
 Friend Class TestProject
     Public ReadOnly Store As String
     Public ReadOnly Folder As String
-    Public Const ShopPhp As String = "<?php" & vbLf & "class Shop {" & vbLf & "    var $items;" & vbLf & "    private var $total;" & vbLf &
+    Private Const ShopPhp As String = "<?php" & vbLf & "class Shop {" & vbLf & "    var $items;" & vbLf & "    private var $total;" & vbLf &
         "    /**" & vbLf & "     * Adds an item." & vbLf & "     * @param string $name" & vbLf & "     */" & vbLf &
         "    public function add($name, $price) {" & vbLf & "    }" & vbLf & "    private function recount() {" & vbLf & "    }" & vbLf & "}" & vbLf
 
