@@ -37,20 +37,46 @@ Public Class Form2Tests
             Assert.Equal({"lib", "index.php", "PHPDoc Source Files"}, Names(form.TreeView1.Nodes))
             Assert.Equal({"sub"}, Names(NodeAt(form, "lib").Nodes))
             Assert.Equal({"Index", "Document header", "Document", "Menus", "Script"}, Names(NodeAt(form, "PHPDoc Source Files").Nodes))
+            Assert.False(form.LinkLabel1.Bounds.IntersectsWith(form.ProgressBar1.Bounds))
         End Using
     End Sub
 
     <Fact>
-    Public Sub ExpandingAFolderAddsItsPhpFilesOnce()
+    Public Sub NextOnASecondProjectTitlesForm2WithThatProjectAlone()
         Dim project As New TestProject()
-        Using form = Open()
-            Dim folder = NodeAt(form, "lib")
-            For i = 1 To 2
-                folder.Expand()
-                folder.Collapse()
+        Dim titles As New List(Of String)
+        Dim opened As Form2 = Nothing
+        Using form As New Form1()
+            form.Show()
+            form.projectFolder.Text = project.Folder
+            For Each name In {"first", "second"}
+                form.projectName.Text = name
+                TestProject.WhenModal(Of Form2)(Sub(f)
+                                                    opened = f
+                                                    titles.Add(f.Text)
+                                                End Sub)
+                form.step2.PerformClick()
             Next
-            Assert.Equal({"sub", "Shop.php"}, Names(folder.Nodes))
-            Assert.Equal({"util.php"}, Names(NodeAt(form, "lib", "sub").Nodes))
+        End Using
+        opened.Dispose()
+        Assert.Equal({"PHPDoc - first", "PHPDoc - second"}, titles)
+    End Sub
+
+    <Fact>
+    Public Sub ExpandingFoldersTwiceAddsTheirSubfoldersAndPhpFilesOnce()
+        Dim project As New TestProject()
+        Directory.CreateDirectory(project.PathOf("lib", "sub", "deeper"))
+        File.WriteAllText(project.PathOf("lib", "sub", "deeper", "d.php"), "<?php")
+        Using form = Open()
+            For Each folder In {NodeAt(form, "lib"), NodeAt(form, "lib", "sub")}
+                For i = 1 To 2
+                    folder.Expand()
+                    folder.Collapse()
+                Next
+            Next
+            Assert.Equal({"sub", "Shop.php"}, Names(NodeAt(form, "lib").Nodes))
+            Assert.Equal({"deeper", "util.php"}, Names(NodeAt(form, "lib", "sub").Nodes))
+            Assert.Equal({"d.php"}, Names(NodeAt(form, "lib", "sub", "deeper").Nodes))
         End Using
     End Sub
 
@@ -73,7 +99,10 @@ Public Class Form2Tests
         Dim util As String = project.PathOf("lib", "sub", "util.php")
         Dim backup As String = project.PathOf("PHPDoc", "orig", Date.Now.ToString("dd.MM.yyyy"), "lib", "sub", "util.php")
         Using form = Open("PHPDoc Source Files", "Index")
-            Assert.Contains("{projectName}", form.RichTextBox1.Text)
+            Dim editor As RichTextBox = form.RichTextBox1
+            Assert.Contains("{projectName}", editor.Text)
+            ' Lines wider than the box's default width do not wrap.
+            Assert.Equal(Array.IndexOf(editor.Lines, "</html>"), editor.GetLineFromCharIndex(editor.Text.IndexOf("</html>")))
             form.TreeView1.SelectedNode = NodeAt(form, "lib", "sub", "util.php")
             Assert.True(form.btnSave.Visible)
             Assert.Equal("<?php|$x = 1;|", Join(form.RichTextBox1.Lines, "|"))

@@ -16,7 +16,7 @@ Public Class Form2
         Dim screenWidth As Double = SystemInformation.VirtualScreen.Width / 2 - Me.Width / 2
         Dim screenHeight As Double = SystemInformation.VirtualScreen.Height / 2 - Me.Height / 2
         Me.Location = New System.Drawing.Point(screenWidth, screenHeight)
-        Text = Text & projectName
+        Text = "PHPDoc - " & projectName
         ' The project's .txt file holds the project folder path, and it must exist before the form
         ' loads.
         folderLocation = System.IO.File.ReadAllText(projectSaveLocation & "\" & projectName & ".txt")
@@ -122,7 +122,7 @@ Public Class Form2
     Private Sub form2HeightChange() Handles MyBase.SizeChanged
         TreeView1.Height = Me.Height - 65
         createDocument.Location = New System.Drawing.Point(320, Me.Height - 73)
-        LinkLabel1.Location = New System.Drawing.Point(453, Me.Height - 69)
+        LinkLabel1.Location = New System.Drawing.Point(566, Me.Height - 69)
         btnSave.Location = New System.Drawing.Point(1193, Me.Height - 73)
         If Panel1 IsNot Nothing Then
             Panel1.Size = New Size(948, Me.Height - 90)
@@ -213,8 +213,8 @@ Public Class Form2
                 RichTextBox1.Name = "RichTextBox1"
                 RichTextBox1.Size = New Size(948, Me.Height - 90)
                 RichTextBox1.TabIndex = 4
-                RichTextBox1.Text = System.IO.File.ReadAllText(fileNamee)
                 Panel1.Controls.Add(RichTextBox1)
+                RichTextBox1.Text = System.IO.File.ReadAllText(fileNamee)
                 btnSave.Visible = True
             End If
         End If
@@ -229,13 +229,14 @@ Public Class Form2
     ''' <summary>
     ''' Folders are read one level below the expanded node. A child folder's PHP files are only
     ''' added when it has no subfolders, and foldersReaded stops a folder's files being added twice.
+    ''' A child node that already holds nodes is not read again.
     ''' </summary>
     Private Sub TreeView1_AfterExpand(sender As Object, e As TreeViewEventArgs) Handles TreeView1.AfterExpand
         Dim baseName As String
         Dim nodeTag As Object
         Dim nodeType As Object
         For Each node As TreeNode In e.Node.Nodes
-            If Me.baseName(node.Tag).IndexOf(".") = -1 And node.Tag.length > 1 Then
+            If Me.baseName(node.Tag).IndexOf(".") = -1 And node.Tag.length > 1 And node.Nodes.Count = 0 Then
                 folders.Clear()
                 readFolders(node.Tag, 0)
                 If folders.Count = 0 Then
