@@ -81,6 +81,20 @@ Public Class Form2Tests
     End Sub
 
     <Fact>
+    Public Sub ATopFolderHoldingOnlyAPhpFileListsItOnce()
+        Dim project As New TestProject()
+        Directory.CreateDirectory(project.PathOf("inc"))
+        File.WriteAllText(project.PathOf("inc", "h.php"), "<?php")
+        Using form = Open()
+            For i = 1 To 2
+                NodeAt(form, "inc").Expand()
+                NodeAt(form, "inc").Collapse()
+            Next
+            Assert.Equal({"h.php"}, Names(NodeAt(form, "inc").Nodes))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SelectingAPhpFileListsItsDeclarationsAsLinks()
         Dim project As New TestProject()
         Using form = Open("lib", "Shop.php")

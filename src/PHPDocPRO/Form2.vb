@@ -72,6 +72,20 @@ Public Class Form2
                 TreeView1.Nodes(parentIndex).Nodes.Add(projekt)
             End If
         Next
+        ' A top folder without subfolders gets its PHP files now, so that it can be expanded.
+        For Each node As TreeNode In TreeView1.Nodes
+            If node.Nodes.Count = 0 Then
+                files.Clear()
+                readFiles(node.Tag)
+                foldersReaded.Add(node.Tag)
+                For Each folderRow As Object In files
+                    Dim projekt As New TreeNode(Me.baseName(folderRow(0)))
+                    projekt.Tag = folderRow(4)
+                    node.Nodes.Add(projekt)
+                Next
+            End If
+        Next
+        files.Clear()
         ' Root PHP files are added after all folders so the folder indices used above stay valid.
         readFiles(folder)
         For Each folderRow As Object In files
