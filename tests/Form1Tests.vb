@@ -23,10 +23,13 @@ Public Class Form1Tests
         Using cache As New FileStream(project.PathOf("PHPDoc", "orig", "day", "a.php"), FileMode.Create)
             cache.SetLength(3 * 1024 * 1024)
         End Using
+        File.WriteAllText(Path.Combine(project.Store, "nocache.txt"), project.PathOf("lib"))
         Using form As New Form1()
             form.Show()
-            form.projectList.SelectedIndex = 0
+            form.projectList.SelectedItem = "shop"
             Assert.Equal("Cache folder size ""PHPDoc\orig"": 3 MB", form.Label3.Text)
+            form.projectList.SelectedItem = "nocache"
+            Assert.Equal("", form.Label3.Text)
         End Using
     End Sub
 

@@ -65,8 +65,8 @@ Public Class Form2Tests
     <Fact>
     Public Sub ExpandingFoldersTwiceAddsTheirSubfoldersAndPhpFilesOnce()
         Dim project As New TestProject()
-        Directory.CreateDirectory(project.PathOf("lib", "sub", "deeper"))
-        File.WriteAllText(project.PathOf("lib", "sub", "deeper", "d.php"), "<?php")
+        Directory.CreateDirectory(project.PathOf("lib", "sub", "v1.2"))
+        File.WriteAllText(project.PathOf("lib", "sub", "v1.2", "d.php"), "<?php")
         Using form = Open()
             For Each folder In {NodeAt(form, "lib"), NodeAt(form, "lib", "sub")}
                 For i = 1 To 2
@@ -75,8 +75,10 @@ Public Class Form2Tests
                 Next
             Next
             Assert.Equal({"sub", "Shop.php"}, Names(NodeAt(form, "lib").Nodes))
-            Assert.Equal({"deeper", "util.php"}, Names(NodeAt(form, "lib", "sub").Nodes))
-            Assert.Equal({"d.php"}, Names(NodeAt(form, "lib", "sub", "deeper").Nodes))
+            Assert.Equal({"v1.2", "util.php"}, Names(NodeAt(form, "lib", "sub").Nodes))
+            Assert.Equal({"d.php"}, Names(NodeAt(form, "lib", "sub", "v1.2").Nodes))
+            form.TreeView1.SelectedNode = NodeAt(form, "lib", "sub", "v1.2")
+            Assert.Empty(form.Panel1.Controls)
         End Using
     End Sub
 
@@ -99,10 +101,10 @@ Public Class Form2Tests
         Dim project As New TestProject()
         Using form = Open("lib", "Shop.php")
             Dim links = form.Panel1.Controls.Cast(Of LinkLabel)().ToArray()
-            Assert.Equal({"class Shop ", "var $items", "private var $total", "public function add($name, $price) ", "private function recount() "},
-                         links.Select(Function(l) l.Text).ToArray())
-            Assert.Equal({18, 51, 84, 117, 150}, links.Select(Function(l) l.Top).ToArray())
-            Assert.Equal({Color.Black, Color.Black, Color.Red, Color.Black, Color.Red}, links.Select(Function(l) l.LinkColor).ToArray())
+            Assert.Equal({"class Shop ", "var $items", "private var $total", "public function add($name, $price) ", "private function recount() ",
+                          "abstract protected function check($id);"}, links.Select(Function(l) l.Text).ToArray())
+            Assert.Equal({18, 51, 84, 117, 150, 183}, links.Select(Function(l) l.Top).ToArray())
+            Assert.Equal({Color.Black, Color.Black, Color.Red, Color.Black, Color.Red, Color.Black}, links.Select(Function(l) l.LinkColor).ToArray())
             Assert.False(form.btnSave.Visible)
         End Using
     End Sub
@@ -140,6 +142,11 @@ Public Class Form2Tests
             opened.Dispose()
             Assert.Equal({project.PathOf("lib", "Shop.php"), "public function add($name, $price) {", "    public function add($name, $price) {", project.Folder, "* Adds an item."},
                          {opened.fileName, opened.fileLineString, opened.fileLineStringPure, opened.folderLocation, opened.RichTextBox1.Lines(1)})
+            link = form.Panel1.Controls.Cast(Of LinkLabel)().Single(Function(l) l.Text.StartsWith("abstract"))
+            TestProject.WhenModal(Of Form3)(Sub(f) opened = f)
+            GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(link, {EventArgs.Empty})
+            opened.Dispose()
+            Assert.Equal({"abstract protected function check($id);", "    abstract protected function check($id);"}, {opened.fileLineString, opened.fileLineStringPure})
         End Using
     End Sub
 End Class

@@ -16,6 +16,9 @@ Public Class Form3Tests
         Using form = Open(project, "    private function recount() {")
             Assert.Equal("", form.RichTextBox1.Text)
         End Using
+        Using form = Open(project, "    abstract protected function check($id);")
+            Assert.Equal({"$id"}, (From c As Control In form.Panel1.Controls Select c.Text).ToArray())
+        End Using
     End Sub
 
     <Fact>
@@ -47,8 +50,15 @@ Public Class Form3Tests
             form.RichTextBox1.Text = "Counts again."
             form.save.PerformClick()
         End Using
+        Using form = Open(project, "    abstract protected function check($id);")
+            For Each comment In {"Checks.", "Checks the id."}
+                form.RichTextBox1.Text = comment
+                form.save.PerformClick()
+            Next
+        End Using
         Assert.Equal({"<?php", "class Shop {", "    var $items;", "    private var $total;", "    /**", "    * Adds one item.", "    */",
-                      "    public function add($name, $price) {", "    }", "    /**", "    * Counts again.", "    */", "    private function recount() {", "    }", "}"},
+                      "    public function add($name, $price) {", "    }", "    /**", "    * Counts again.", "    */", "    private function recount() {", "    }",
+                      "    /**", "    * Checks the id.", "    */", "    abstract protected function check($id);", "}"},
                      File.ReadAllLines(project.PathOf("lib", "Shop.php")))
         Assert.Contains("    * Adds one item.", File.ReadAllText(project.PathOf("PHPDoc", "orig", Date.Now.ToString("dd.MM.yyyy"), "lib", "Shop.php")))
     End Sub

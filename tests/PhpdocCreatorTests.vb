@@ -6,6 +6,8 @@ Public Class PhpdocCreatorTests
         Dim failure As Exception = Nothing
         TestProject.WhenModal(Of Form2)(Sub(f)
                                             shown = f
+                                            ' Pages are written again after the PHPDoc\files folder is removed.
+                                            Directory.Delete(project.PathOf("PHPDoc", "files"), True)
                                             failure = Record.Exception(Sub() f.createDocument.PerformClick())
                                         End Sub)
         Using form As New Form1()

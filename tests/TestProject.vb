@@ -7,7 +7,8 @@ Friend Class TestProject
     Public ReadOnly Folder As String
     Private Const ShopPhp As String = "<?php" & vbLf & "class Shop {" & vbLf & "    var $items;" & vbLf & "    private var $total;" & vbLf &
         "    /**" & vbLf & "     * Adds an item." & vbLf & "     * @param string $name" & vbLf & "     */" & vbLf &
-        "    public function add($name, $price) {" & vbLf & "    }" & vbLf & "    private function recount() {" & vbLf & "    }" & vbLf & "}" & vbLf
+        "    public function add($name, $price) {" & vbLf & "    }" & vbLf & "    private function recount() {" & vbLf & "    }" & vbLf &
+        "    abstract protected function check($id);" & vbLf & "}" & vbLf
 
     Sub New(Optional name As String = "shop")
         Dim root As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())

@@ -53,6 +53,8 @@ Public Class Form1
 		If Directory.Exists(path & "\PHPDoc\orig") Then
 			' Bytes are shown as whole megabytes, e.g. 3,145,728 bytes gives "3 MB".
 			Label3.Text = "Cache folder size ""PHPDoc\orig"": " & Math.Round(DirSize(New DirectoryInfo(path & "\PHPDoc\orig")) / 1024 / 1024).ToString & " MB"
+		Else
+			Label3.Text = ""
         End If
 	End Sub
 

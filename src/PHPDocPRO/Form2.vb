@@ -150,8 +150,10 @@ Public Class Form2
         openedFileName = fileNamee
         btnSave.Visible = False
         linkAdded = False
-        ' The previous panel is dropped so links from the last selection do not pile up.
+        ' The previous panel is dropped and disposed, with the links or editor of the last
+        ' selection, so they do not pile up.
         Me.Controls.Remove(Panel1)
+        If Panel1 IsNot Nothing Then Panel1.Dispose()
 
         Panel1 = New Panel
         Panel1.AutoScroll = True
@@ -160,8 +162,8 @@ Public Class Form2
         Panel1.Size = New Size(948, Me.Height - 90)
         Panel1.TabIndex = 2
         Me.Controls.Add(Panel1)
-        ' Tags without a dot in their last segment are treated as folders and show an empty panel.
-        If baseName(fileNamee).IndexOf(".") <> -1 And fileNamee.Length > 1 Then
+        ' Folders, and tags without a dot in their last segment, show an empty panel.
+        If baseName(fileNamee).IndexOf(".") <> -1 And fileNamee.Length > 1 And Not Directory.Exists(fileNamee) Then
             If Not baseName(fileNamee).IndexOf(".php") = -1 Then
                 ' The first link sits at y = 18, and each later link is 33 px lower: 18, 51, 84,
                 ' and so on.
@@ -173,9 +175,9 @@ Public Class Form2
                     ' A class line must contain "class " and "{" but no "(" or "*", which leaves
                     ' out calls and comment lines.
                     If Not rg.IndexOf("class ") = -1 And Not rg.IndexOf("{") = -1 And rg.IndexOf("(") = -1 And rg.IndexOf("*") = -1 Then
-                        ' Link data is "path;line;raw line". LinkLabel_Click splits it on ';' and
-                        ' reads the first three fields.
-                        AddLinkLabel(2, c, rg.Replace("{", "").Replace(" {", ""), fileNamee & ";" & rg & ";" & rg)
+                        ' Link data is path, line and raw line, each ended by a line feed, which no
+                        ' line holds. LinkLabel_Click splits it and reads the first three fields.
+                        AddLinkLabel(2, c, rg.Replace("{", "").Replace(" {", ""), fileNamee & vbLf & rg & vbLf & rg)
                         linkAdded = True
                         c = c + 33
                     End If
@@ -184,18 +186,18 @@ Public Class Form2
                         ' only a standalone var keyword makes a link.
                         Dim comment = Regex.Match(rg, "([a-zA-Z0-9$.=']+)var")
                         If Not comment.Success Then
-                            ' Semicolons are removed before rg goes into the ';'-separated link
-                            ' data.
+                            ' Semicolons are removed, as Form3 removes them from var lines before
+                            ' it matches them.
                             rg = Replace(rg, ";", "")
                             ' This keeps the line before its leading whitespace is trimmed. It
                             ' becomes the third link-data field.
                             Dim isStatic As String = rg
                             If Not rg.IndexOf("private") = -1 Then
-                                rg = Regex.Replace(rg, "([\s]+)private", "private")
+                                rg = Regex.Replace(rg, "^([\s]+)(?=.*private)", "")
                             Else
-                                rg = Regex.Replace(rg, "([\s]+)var", "var")
+                                rg = Regex.Replace(rg, "^([\s]+)(?=.*var)", "")
                             End If
-                            AddLinkLabel(2, c, rg, fileNamee & ";" & rg & ";" & isStatic)
+                            AddLinkLabel(2, c, rg, fileNamee & vbLf & rg & vbLf & isStatic)
                             linkAdded = True
                             c = c + 33
                         End If
@@ -205,13 +207,13 @@ Public Class Form2
                         If Not comment.Success Then
                             Dim isStatic As String = rg
                             If Not rg.IndexOf("private") = -1 Then
-                                rg = Regex.Replace(rg, "([\s]+)private", "private")
+                                rg = Regex.Replace(rg, "^([\s]+)(?=.*private)", "")
                             ElseIf Not rg.IndexOf("public") = -1 Then
-                                rg = Regex.Replace(rg, "([\s]+)public", "public")
+                                rg = Regex.Replace(rg, "^([\s]+)(?=.*public)", "")
                             Else
-                                rg = Regex.Replace(rg, "([\s]+)function", "function")
+                                rg = Regex.Replace(rg, "^([\s]+)(?=.*function)", "")
                             End If
-                            AddLinkLabel(2, c, rg.Replace("{", "").Replace(" {", ""), fileNamee & ";" & rg & ";" & isStatic)
+                            AddLinkLabel(2, c, rg.Replace("{", "").Replace(" {", ""), fileNamee & vbLf & rg & vbLf & isStatic)
                             linkAdded = True
                             c = c + 33
                         End If
@@ -250,7 +252,7 @@ Public Class Form2
         Dim nodeTag As Object
         Dim nodeType As Object
         For Each node As TreeNode In e.Node.Nodes
-            If Me.baseName(node.Tag).IndexOf(".") = -1 And node.Tag.length > 1 And node.Nodes.Count = 0 Then
+            If (Me.baseName(node.Tag).IndexOf(".") = -1 Or Directory.Exists(node.Tag)) And node.Tag.length > 1 And node.Nodes.Count = 0 Then
                 folders.Clear()
                 readFolders(node.Tag, 0)
                 If folders.Count = 0 Then
@@ -294,7 +296,7 @@ Public Class Form2
         End If
     End Sub
     Public Sub LinkLabel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim theData As String() = Split(CType(sender, LinkLabel).Links(0).LinkData, ";")
+        Dim theData As String() = Split(CType(sender, LinkLabel).Links(0).LinkData, vbLf)
         Form3.fileName = theData(0)
         Form3.fileLineString = theData(1)
         Form3.fileLineStringPure = theData(2)
@@ -347,7 +349,7 @@ Public Class Form2
             Dim sdir As String
             For Each sdir In filess
                 ' Row level is always 0, and the index counts matches within this one folder only.
-                If Not sdir.IndexOf(".php") = -1 Then
+                If Path.GetExtension(sdir).StartsWith(".php") Then
                     files.Add(New String() {sdir, 0, "file", fileIndex, sdir})
                     fileIndex = fileIndex + 1
                 End If
@@ -358,11 +360,12 @@ Public Class Form2
     ''' <summary>
     ''' Mirrors the file's path relative to folderLocation under sDestination. For example, with
     ''' folderLocation C:\site, C:\site\lib\a.php is copied to sDestination\lib\a.php, and \lib is
-    ''' created first if missing.
+    ''' created first if missing. A file outside folderLocation keeps its whole folder path, less the
+    ''' drive's colon: C:\app\index.html is copied to sDestination\C\app\index.html.
     ''' </summary>
     Private Sub makeCopy(fileToCopy As String, sDestination As String)
         Dim newFolder As String = fileToCopy.Remove(fileToCopy.Length - baseName(fileToCopy).Length - 1)
-        newFolder = Replace(newFolder, folderLocation, "")
+        newFolder = Replace(Replace(newFolder, folderLocation, ""), ":", "")
         Dim createFolder As String = ""
         For Each folderName In newFolder.Split("\")
             If folderName.Length > 0 Then

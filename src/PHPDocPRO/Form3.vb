@@ -49,16 +49,15 @@ Public Class Form3
         For i As Integer = linesReversed.Count - 1 To 0 Step -1
             Dim tempLine As String = linesReversed(i)
 
-            ' Leading whitespace before the keyword is removed so the line can match
-            ' fileLineString.
+            ' The line's leading whitespace is removed so the line can match fileLineString.
             If Not tempLine.IndexOf("private") = -1 Then
-                tempLine = Regex.Replace(tempLine, "([\s]+)private", "private")
+                tempLine = Regex.Replace(tempLine, "^([\s]+)(?=.*private)", "")
             ElseIf Not tempLine.IndexOf("public") = -1 Then
-                tempLine = Regex.Replace(tempLine, "([\s]+)public", "public")
+                tempLine = Regex.Replace(tempLine, "^([\s]+)(?=.*public)", "")
             ElseIf Not tempLine.IndexOf("var $") = -1 Then
-                tempLine = Regex.Replace(tempLine, "([\s]+)var", "var")
+                tempLine = Regex.Replace(tempLine, "^([\s]+)(?=.*var)", "")
             Else
-                tempLine = Regex.Replace(tempLine, "([\s]+)function", "function")
+                tempLine = Regex.Replace(tempLine, "^([\s]+)(?=.*function)", "")
             End If
 
             If Not tempLine.IndexOf("var $") = -1 Then
@@ -152,10 +151,9 @@ Public Class Form3
         If Not fileLineStringPure.IndexOf("function ") = -1 Then
             temp = fileLineStringPure.Replace("private ", "")
             temp = temp.Replace("public ", "")
-            ' Keeps only the text before the first "f", which is the declaration's indentation.
-            ' For example, "    public function x(" gives four spaces. Every written comment line
-            ' is prefixed with it.
-            temp = temp.Split("f")(0)
+            ' Keeps only the declaration's indentation. For example, "    public static function
+            ' x(" gives four spaces. Every written comment line is prefixed with it.
+            temp = Regex.Match(temp, "^([\s]*)").Value
         ElseIf Not fileLineStringPure.IndexOf("var ") = -1 Then
             temp = fileLineStringPure.Replace("private ", "")
             temp = temp.Split("v")(0)
@@ -226,6 +224,8 @@ Public Class Form3
             Next
             fileString = fileString.Replace("?>" & vbNewLine, "?>").Replace("?>" & vbLf, "?>")
 
+            ' With no block before, the new block starts below the kept line.
+            If fileLineStart = fileLineEnd Then fileLineStart = fileLineStart + 1
             fileLineEnd = fileLineStart
             Dim tempTextboxArray As String() = Split(arrayValue, vbLf)
 
@@ -264,13 +264,13 @@ Public Class Form3
             Dim counter As Integer = 0
             Dim holderString As String = ""
             Dim tempCounter As Integer = 1
-            ' Text before the first "(" is dropped and the closing ") {" removed, so "function
-            ' f($a, $b) {" yields $a and $b.
+            ' Text before the first "(" is dropped and the closing ") {", ");" or ")" removed, so
+            ' "function f($a, $b) {" yields $a and $b.
             For Each line As String In fileLineString.Split("(")
 
                 If tempCounter > 1 Then
                     Dim tempLine As String = line & "("
-                    tempLine = tempLine.Replace(") {", "){")
+                    tempLine = tempLine.Replace(") {", "){").Replace(");", "){").Replace(")(", "){(")
                     holderString = holderString & tempLine.Replace("){(", "")
                 End If
 

@@ -48,6 +48,8 @@ Public Class phpdocCreator
         File.WriteAllText(projectLocation & "\PHPDoc\menus.html", Replace(contents, "{menus}", listOfMenus))
     End Sub
     Private Sub createFiles()
+        ' The root folder's pages go straight into PHPDoc\files, so it is created first.
+        Directory.CreateDirectory(projectLocation & "\PHPDoc\files")
         recursiveFiles(projectLocation)
     End Sub
     Private Sub recursiveMenu(ByVal folderName As String, ByVal parentFolderName As String, ByVal nodeLevel As Integer)
@@ -97,9 +99,8 @@ Public Class phpdocCreator
             getDocpath = parentFolderName
         End If
         For Each filePath In fullFile
-            ' A path counts as PHP if it contains ".php" anywhere, including inside a longer
-            ' extension.
-            If Not filePath.IndexOf(".php") = -1 Then
+            ' A file counts as PHP if its extension starts with ".php", as ".php5" does.
+            If Path.GetExtension(filePath).StartsWith(".php") Then
                 ' Level 2 lists nothing here because its parent is the project root, whose files
                 ' level 1 lists.
                 If nodeLevel > 2 Then
@@ -127,7 +128,7 @@ Public Class phpdocCreator
         For Each filePath In fullFile
             ' Files are written under PHPDoc\files in the same folder layout as the project.
             Dim saveFileName As String = projectLocation & "\PHPDoc\files" & Replace(folderName, projectLocation, "")
-            If Not filePath.IndexOf(".php") = -1 Then
+            If Path.GetExtension(filePath).StartsWith(".php") Then
                 createDocFileContent(filePath, saveFileName)
             End If
         Next
@@ -182,9 +183,9 @@ Public Class phpdocCreator
                 lines = lines & fullLine & "</div>" & vbCrLf
                 commentOpen = False
             ElseIf Not fullLine.IndexOf("class ") = -1 And fullLine.IndexOf("(") = -1 And fullLine.IndexOf("$") = -1 Then
-                ' The class name is the second space-separated token. Example: "class Foo extends
+                ' The class name is the token after "class ". Example: "abstract class Foo extends
                 ' Bar" gives "class Foo" and the anchor "classFoo".
-                Dim getClassName As String = "class " & fullLine.Split(" ")(1).Replace(vbTab, "")
+                Dim getClassName As String = "class " & fullLine.Substring(fullLine.IndexOf("class ")).Split(" ")(1).Replace(vbTab, "")
                 If commentCheck.Length > 0 Then
                     TOC = TOC & commentCheck
                     commentCheck = ""
@@ -262,16 +263,16 @@ Public Class phpdocCreator
         File.WriteAllText(location & "\" & baseName(fileName).Replace(".php", ".html"), header & vbCrLf & document & vbCrLf & script)
     End Sub
     ''' <summary>
-    ''' This removes the whitespace before the first keyword found. Example: "    public function
-    ''' foo" becomes "public function foo".
+    ''' This removes the leading whitespace. Example: "    protected function foo" becomes
+    ''' "protected function foo".
     ''' </summary>
     Private Function replaceWhiteSpace(ByRef text As String, ByRef name As String) As String
         If Not text.IndexOf("private") = -1 Then
-            text = Regex.Replace(text, "([\s]+)private", "private")
+            text = Regex.Replace(text, "^([\s]+)(?=.*private)", "")
         ElseIf Not text.IndexOf("public") = -1 Then
-            text = Regex.Replace(text, "([\s]+)public", "public")
+            text = Regex.Replace(text, "^([\s]+)(?=.*public)", "")
         Else
-            text = Regex.Replace(text, "([\s]+)" & name, name)
+            text = Regex.Replace(text, "^([\s]+)(?=.*" & name & ")", "")
         End If
 
         Return text
