@@ -97,9 +97,10 @@ Public Class Form2
         openedFileName = fileLoc
         btnSave.Visible = False
         linkAdded = False
-        ' The panel is rebuilt on every selection, which discards the previous file's links or
-        ' editor.
+        ' The panel is rebuilt on every selection, which discards and disposes the previous
+        ' file's links or editor.
         Me.Controls.Remove(Panel1)
+        If Not Panel1 Is Nothing Then Panel1.Dispose()
         Panel1 = New Panel
         Panel1.AutoScroll = True
         Panel1.Location = New Point(320, 13)
@@ -107,8 +108,9 @@ Public Class Form2
         Panel1.Size = New Size(948, Me.Height - 90)
         Panel1.TabIndex = 1
         Me.Controls.Add(Panel1)
-        ' A dot in the last path segment marks a file. Folders get no panel content.
-        If baseName(fileLoc).IndexOf(".") <> -1 And fileLoc.Length > 1 Then
+        ' A dot in the last path segment marks a file, unless it names a folder. Folders get no
+        ' panel content.
+        If baseName(fileLoc).IndexOf(".") <> -1 And fileLoc.Length > 1 And Not Directory.Exists(fileLoc) Then
             Dim Y As Integer = 18
             Dim X As Integer = 1
             For Each line As String In File.ReadLines(fileLoc)
@@ -147,10 +149,10 @@ Public Class Form2
     End Sub
     Private Sub TreeView1_AfterExpand(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeView1.AfterExpand
         For Each nodeExp As TreeNode In e.Node.Nodes
-            If (baseName(nodeExp.Tag).IndexOf(".") = -1) And (nodeExp.Tag.length > 1) Then
+            If (baseName(nodeExp.Tag).IndexOf(".") = -1 Or Directory.Exists(nodeExp.Tag)) And (nodeExp.Tag.length > 1) And (nodeExp.Nodes.Count = 0) Then
                 folders.Clear()
-                ' Rescans each child folder. Only its level-0 entries, its direct subfolders,
-                ' become nodes here.
+                ' Scans each child folder that has no nodes yet. Only its level-0 entries, its
+                ' direct subfolders, become nodes here.
                 readFolders(nodeExp.Tag, 0)
                 If (folders.Count = 0) Then
                     ' foldersReaded makes sure a folder's files are added only once across
@@ -243,8 +245,8 @@ Public Class Form2
     Private Function readFiles(ByRef folderName As String) As Boolean
         Dim b As Integer = 0
         For Each f As String In System.IO.Directory.GetFiles(folderName)
-            ' Matches any full path that contains ".php".
-            If f.IndexOf(".php") <> -1 Then
+            ' Matches a file whose extension starts with ".php".
+            If Path.GetExtension(f).StartsWith(".php") Then
                 files.Add(New String() {f, 0, "file", b, f})
                 b = b + 1
             End If

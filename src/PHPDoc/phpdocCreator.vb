@@ -81,6 +81,8 @@ Public Class phpdocCreator
     End Sub
 
     Private Sub createFiles()
+        ' The root folder's pages go straight into PHPDoc\files, so it is created first.
+        System.IO.Directory.CreateDirectory(projectLocation & "\PHPDoc\files")
         recursiveFiles(projectLocation)
     End Sub
 
@@ -147,8 +149,8 @@ Public Class phpdocCreator
 
 
         For Each fileFullName In files
-            ' IndexOf matches ".php" anywhere in the full path, not only as the extension.
-            If fileFullName.IndexOf(".php") <> -1 Then
+            ' A file counts as PHP if its extension starts with ".php".
+            If System.IO.Path.GetExtension(fileFullName).StartsWith(".php") Then
                 If nodeLevel > 2 Then
                     ' Any earlier identical link is removed before appending, so each file appears
                     ' once, at the position where it was emitted last.
@@ -178,7 +180,7 @@ Public Class phpdocCreator
 
 
         For Each fileFullName In files
-            If fileFullName.IndexOf(".php") <> -1 Then
+            If System.IO.Path.GetExtension(fileFullName).StartsWith(".php") Then
                 ' Pages mirror the source tree, e.g. C:\site\lib\a.php is written to
                 ' C:\site\PHPDoc\files\lib\a.html.
                 newFolder = projectLocation & "\PHPDoc\files" & Replace(folderName, projectLocation, "")
@@ -228,13 +230,13 @@ Public Class phpdocCreator
                     outputHtml = outputHtml & "<div style='color:green;'>" & content & vbCrLf
                 End If
             ElseIf content.IndexOf("* ") <> -1 And content.IndexOf(";") = -1 Then
-                outputHtml = outputHtml & content & vbCrLf
+                outputHtml = outputHtml & content.Replace("<", "&lt;").Replace(">", "&gt;") & vbCrLf
             ElseIf content.IndexOf("*/") <> -1 Then
                 outputHtml = outputHtml & content & "</div>" & vbCrLf
             ElseIf content.IndexOf("class ") <> -1 And content.IndexOf("(") = -1 And content.IndexOf("$") = -1 Then
                 'Class
 
-                Dim className As String = "class " & content.Split(" ")(1).Replace(vbTab, "")
+                Dim className As String = "class " & content.Substring(content.IndexOf("class ")).Split(" ")(1).Replace(vbTab, "")
 
                 If descriptionContent.Length > 0 Then
                     phpContent &= descriptionContent
