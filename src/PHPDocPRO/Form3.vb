@@ -149,11 +149,9 @@ Public Class Form3
         Dim temp As String = ""
 
         If Not fileLineStringPure.IndexOf("function ") = -1 Then
-            temp = fileLineStringPure.Replace("private ", "")
-            temp = temp.Replace("public ", "")
             ' Keeps only the declaration's indentation. For example, "    public static function
             ' x(" gives four spaces. Every written comment line is prefixed with it.
-            temp = Regex.Match(temp, "^([\s]*)").Value
+            temp = Regex.Match(fileLineStringPure, "^([\s]*)").Value
         ElseIf Not fileLineStringPure.IndexOf("var ") = -1 Then
             temp = fileLineStringPure.Replace("private ", "")
             temp = temp.Split("v")(0)
