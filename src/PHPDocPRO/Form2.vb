@@ -8,14 +8,14 @@ Public Class Form2
     Dim files As New ArrayList
     Dim foldersReaded As New ArrayList
     Public projectName As String
-    Dim CTC As New phpdocCreator
+    Dim creator As New phpdocCreator
     Dim linkAdded As Boolean = False
     Dim openedFileName As String = ""
     Dim folderLocation As String = ""
     Private Sub Form2_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim screenWidth As Double = SystemInformation.VirtualScreen.Width / 2 - Me.Width / 2
-        Dim screenHeight As Double = SystemInformation.VirtualScreen.Height / 2 - Me.Height / 2
-        Me.Location = New System.Drawing.Point(screenWidth, screenHeight)
+        Dim x As Double = SystemInformation.VirtualScreen.Width / 2 - Me.Width / 2
+        Dim y As Double = SystemInformation.VirtualScreen.Height / 2 - Me.Height / 2
+        Me.Location = New System.Drawing.Point(x, y)
         Text = "PHPDoc - " & projectName
         ' The project's .txt file holds the project folder path, and it must exist before the form
         ' loads.
@@ -44,7 +44,7 @@ Public Class Form2
         foldersReaded.Clear()
         readFolders(folder, 0)
 
-        Dim startNodeLevel As Integer
+        Dim siblingIndex As Integer
         Dim baseName As String
         Dim nodeLevel As Integer
         Dim nodeTag As Object
@@ -57,19 +57,19 @@ Public Class Form2
             nodeTag = folderRow(4)
             nodeLevel = folderRow(1)
             nodeType = folderRow(2)
-            startNodeLevel = folderRow(3)
-            Dim projekt As New TreeNode(baseName)
+            siblingIndex = folderRow(3)
+            Dim nodeToAdd As New TreeNode(baseName)
             ' The sibling index matches the TreeView root index only because level-0 folders are
             ' the first roots added, in order, after Nodes.Clear.
             If nodeType = "dir" And nodeLevel = 0 Then
-                parentIndex = startNodeLevel
+                parentIndex = siblingIndex
             End If
             If nodeLevel = 0 Then
-                projekt.Tag = nodeTag
-                TreeView1.Nodes.Add(projekt)
+                nodeToAdd.Tag = nodeTag
+                TreeView1.Nodes.Add(nodeToAdd)
             ElseIf nodeLevel = 1 Then
-                projekt.Tag = nodeTag
-                TreeView1.Nodes(parentIndex).Nodes.Add(projekt)
+                nodeToAdd.Tag = nodeTag
+                TreeView1.Nodes(parentIndex).Nodes.Add(nodeToAdd)
             End If
         Next
         ' A top folder without subfolders gets its PHP files now, so that it can be expanded.
@@ -79,9 +79,9 @@ Public Class Form2
                 readFiles(node.Tag)
                 foldersReaded.Add(node.Tag)
                 For Each folderRow As Object In files
-                    Dim projekt As New TreeNode(Me.baseName(folderRow(0)))
-                    projekt.Tag = folderRow(4)
-                    node.Nodes.Add(projekt)
+                    Dim nodeToAdd As New TreeNode(Me.baseName(folderRow(0)))
+                    nodeToAdd.Tag = folderRow(4)
+                    node.Nodes.Add(nodeToAdd)
                 Next
             End If
         Next
@@ -91,9 +91,9 @@ Public Class Form2
         For Each folderRow As Object In files
             Dim fileBaseName = Me.baseName(folderRow(0))
             Dim fileTag = folderRow(4)
-            Dim projekt As New TreeNode(fileBaseName)
-            projekt.Tag = fileTag
-            TreeView1.Nodes.Add(projekt)
+            Dim nodeToAdd As New TreeNode(fileBaseName)
+            nodeToAdd.Tag = fileTag
+            TreeView1.Nodes.Add(nodeToAdd)
         Next
 
         Dim phpDocTreeNodeA As New TreeNode("PHPDoc Source Files")
@@ -146,8 +146,8 @@ Public Class Form2
         End If
     End Sub
     Private Sub TreeView1_AfterSelect(sender As Object, e As TreeViewEventArgs) Handles TreeView1.AfterSelect
-        Dim fileNamee As String = TreeView1.SelectedNode.Tag
-        openedFileName = fileNamee
+        Dim fileName As String = TreeView1.SelectedNode.Tag
+        openedFileName = fileName
         btnSave.Visible = False
         linkAdded = False
         ' The previous panel is dropped and disposed, with the links or editor of the last
@@ -163,62 +163,58 @@ Public Class Form2
         Panel1.TabIndex = 2
         Me.Controls.Add(Panel1)
         ' Folders, and tags without a dot in their last segment, show an empty panel.
-        If baseName(fileNamee).IndexOf(".") <> -1 And fileNamee.Length > 1 And Not Directory.Exists(fileNamee) Then
-            If Not baseName(fileNamee).IndexOf(".php") = -1 Then
+        If baseName(fileName).IndexOf(".") <> -1 And fileName.Length > 1 And Not Directory.Exists(fileName) Then
+            If Not baseName(fileName).IndexOf(".php") = -1 Then
                 ' The first link sits at y = 18, and each later link is 33 px lower: 18, 51, 84,
                 ' and so on.
-                Dim c As Integer = 18
-                Dim l As Integer = 1
-                Dim rg As String
-                For Each line In System.IO.File.ReadLines(fileNamee)
-                    rg = line
+                Dim y As Integer = 18
+                For Each line In System.IO.File.ReadLines(fileName)
                     ' A class line must contain "class " and "{" but no "(" or "*", which leaves
                     ' out calls and comment lines.
-                    If Not rg.IndexOf("class ") = -1 And Not rg.IndexOf("{") = -1 And rg.IndexOf("(") = -1 And rg.IndexOf("*") = -1 Then
+                    If Not line.IndexOf("class ") = -1 And Not line.IndexOf("{") = -1 And line.IndexOf("(") = -1 And line.IndexOf("*") = -1 Then
                         ' Link data is path, line and raw line, each ended by a line feed, which no
                         ' line holds. LinkLabel_Click splits it and reads the first three fields.
-                        AddLinkLabel(2, c, rg.Replace("{", "").Replace(" {", ""), fileNamee & vbLf & rg & vbLf & rg)
+                        AddLinkLabel(2, y, line.Replace("{", "").Replace(" {", ""), fileName & vbLf & line & vbLf & line)
                         linkAdded = True
-                        c = c + 33
+                        y = y + 33
                     End If
-                    If Not rg.IndexOf("var $") = -1 And rg.IndexOf("*") = -1 Then
+                    If Not line.IndexOf("var $") = -1 And line.IndexOf("*") = -1 Then
                         ' Skips lines where "var" follows other identifier characters directly, so
                         ' only a standalone var keyword makes a link.
-                        Dim comment = Regex.Match(rg, "([a-zA-Z0-9$.=']+)var")
-                        If Not comment.Success Then
+                        Dim insideWord = Regex.Match(line, "([a-zA-Z0-9$.=']+)var")
+                        If Not insideWord.Success Then
                             ' Semicolons are removed, as Form3 removes them from var lines before
                             ' it matches them.
-                            rg = Replace(rg, ";", "")
+                            line = Replace(line, ";", "")
                             ' This keeps the line before its leading whitespace is trimmed. It
                             ' becomes the third link-data field.
-                            Dim isStatic As String = rg
-                            If Not rg.IndexOf("private") = -1 Then
-                                rg = Regex.Replace(rg, "^([\s]+)(?=.*private)", "")
+                            Dim rawLine As String = line
+                            If Not line.IndexOf("private") = -1 Then
+                                line = Regex.Replace(line, "^([\s]+)(?=.*private)", "")
                             Else
-                                rg = Regex.Replace(rg, "^([\s]+)(?=.*var)", "")
+                                line = Regex.Replace(line, "^([\s]+)(?=.*var)", "")
                             End If
-                            AddLinkLabel(2, c, rg, fileNamee & vbLf & rg & vbLf & isStatic)
+                            AddLinkLabel(2, y, line, fileName & vbLf & line & vbLf & rawLine)
                             linkAdded = True
-                            c = c + 33
+                            y = y + 33
                         End If
                     End If
-                    If Not rg.IndexOf("function ") = -1 And Not rg.IndexOf("(") = -1 And rg.IndexOf("*") = -1 Then
-                        Dim comment = Regex.Match(rg, "([a-zA-Z0-9$.=']+)function")
-                        If Not comment.Success Then
-                            Dim isStatic As String = rg
-                            If Not rg.IndexOf("private") = -1 Then
-                                rg = Regex.Replace(rg, "^([\s]+)(?=.*private)", "")
-                            ElseIf Not rg.IndexOf("public") = -1 Then
-                                rg = Regex.Replace(rg, "^([\s]+)(?=.*public)", "")
+                    If Not line.IndexOf("function ") = -1 And Not line.IndexOf("(") = -1 And line.IndexOf("*") = -1 Then
+                        Dim insideWord = Regex.Match(line, "([a-zA-Z0-9$.=']+)function")
+                        If Not insideWord.Success Then
+                            Dim rawLine As String = line
+                            If Not line.IndexOf("private") = -1 Then
+                                line = Regex.Replace(line, "^([\s]+)(?=.*private)", "")
+                            ElseIf Not line.IndexOf("public") = -1 Then
+                                line = Regex.Replace(line, "^([\s]+)(?=.*public)", "")
                             Else
-                                rg = Regex.Replace(rg, "^([\s]+)(?=.*function)", "")
+                                line = Regex.Replace(line, "^([\s]+)(?=.*function)", "")
                             End If
-                            AddLinkLabel(2, c, rg.Replace("{", "").Replace(" {", ""), fileNamee & vbLf & rg & vbLf & isStatic)
+                            AddLinkLabel(2, y, line.Replace("{", "").Replace(" {", ""), fileName & vbLf & line & vbLf & rawLine)
                             linkAdded = True
-                            c = c + 33
+                            y = y + 33
                         End If
                     End If
-                    l = l + 1
                 Next
             End If
             ' The plain text editor is shown for any dotted file that produced no links, including
@@ -230,7 +226,7 @@ Public Class Form2
                 RichTextBox1.Size = New Size(948, Me.Height - 90)
                 RichTextBox1.TabIndex = 4
                 Panel1.Controls.Add(RichTextBox1)
-                RichTextBox1.Text = System.IO.File.ReadAllText(fileNamee)
+                RichTextBox1.Text = System.IO.File.ReadAllText(fileName)
                 btnSave.Visible = True
             End If
         End If
@@ -250,7 +246,7 @@ Public Class Form2
     Private Sub TreeView1_AfterExpand(sender As Object, e As TreeViewEventArgs) Handles TreeView1.AfterExpand
         Dim baseName As String
         Dim nodeTag As Object
-        Dim nodeType As Object
+        Dim nodeLevel As Object
         For Each node As TreeNode In e.Node.Nodes
             If (Me.baseName(node.Tag).IndexOf(".") = -1 Or Directory.Exists(node.Tag)) And node.Tag.length > 1 And node.Nodes.Count = 0 Then
                 folders.Clear()
@@ -263,20 +259,20 @@ Public Class Form2
                         For Each folderRow As Object In files
                             baseName = Me.baseName(folderRow(0))
                             nodeTag = folderRow(4)
-                            Dim projekt As New TreeNode(baseName)
-                            projekt.Tag = nodeTag
-                            node.Nodes.Add(projekt)
+                            Dim nodeToAdd As New TreeNode(baseName)
+                            nodeToAdd.Tag = nodeTag
+                            node.Nodes.Add(nodeToAdd)
                         Next
                     End If
                 End If
                 For Each folderRow As Object In folders
                     baseName = Me.baseName(folderRow(0))
                     nodeTag = folderRow(4)
-                    nodeType = folderRow(1)
-                    If nodeType = 0 Then
-                        Dim projekt As New TreeNode(baseName)
-                        projekt.Tag = nodeTag
-                        node.Nodes.Add(projekt)
+                    nodeLevel = folderRow(1)
+                    If nodeLevel = 0 Then
+                        Dim nodeToAdd As New TreeNode(baseName)
+                        nodeToAdd.Tag = nodeTag
+                        node.Nodes.Add(nodeToAdd)
                     End If
                 Next
             End If
@@ -289,9 +285,9 @@ Public Class Form2
             For Each folderRow As Object In files
                 baseName = Me.baseName(folderRow(0))
                 nodeTag = folderRow(4)
-                Dim projekt As New TreeNode(baseName)
-                projekt.Tag = nodeTag
-                e.Node.Nodes.Add(projekt)
+                Dim nodeToAdd As New TreeNode(baseName)
+                nodeToAdd.Tag = nodeTag
+                e.Node.Nodes.Add(nodeToAdd)
             Next
         End If
     End Sub
@@ -345,9 +341,9 @@ Public Class Form2
     Private Function readFiles(ByRef folderName As String) As Boolean
         Dim fileIndex As Integer = 0
         If (IO.Directory.Exists(folderName)) Then
-            Dim filess As String() = System.IO.Directory.GetFiles(folderName)
+            Dim folderFiles As String() = System.IO.Directory.GetFiles(folderName)
             Dim sdir As String
-            For Each sdir In filess
+            For Each sdir In folderFiles
                 ' Row level is always 0, and the index counts matches within this one folder only.
                 If Path.GetExtension(sdir).StartsWith(".php") Then
                     files.Add(New String() {sdir, 0, "file", fileIndex, sdir})
@@ -391,9 +387,9 @@ Public Class Form2
         Return pathParts(pathParts.Length - 1)
     End Function
     Private Sub createDocument_Click(sender As Object, e As EventArgs) Handles createDocument.Click
-        CTC.projectName = projectName
-        CTC.projectLocation = System.IO.File.ReadAllText(projectSaveLocation & "\" & projectName & ".txt")
-        CTC.docCreator()
+        creator.projectName = projectName
+        creator.projectLocation = System.IO.File.ReadAllText(projectSaveLocation & "\" & projectName & ".txt")
+        creator.docCreator()
     End Sub
     Private Sub LinkLabel1_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
         System.Diagnostics.Process.Start("http://phpdoc.org/docs/latest/references/phpdoc/index.html")
