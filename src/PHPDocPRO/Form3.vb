@@ -38,16 +38,14 @@ Public Class Form3
 
         Dim tempString As String = ""
         Dim doneSearching As Boolean = False
-        Dim linesReversed As ArrayList = New ArrayList()
-        Dim tempCountReverse As Integer = 0
+        Dim fileLines As ArrayList = New ArrayList()
 
         For Each line In File.ReadLines(fileName)
-            linesReversed.Add(line)
-            tempCountReverse += 1
+            fileLines.Add(line)
         Next
 
-        For i As Integer = linesReversed.Count - 1 To 0 Step -1
-            Dim tempLine As String = linesReversed(i)
+        For i As Integer = fileLines.Count - 1 To 0 Step -1
+            Dim tempLine As String = fileLines(i)
 
             ' The line's leading whitespace is removed so the line can match fileLineString.
             If Not tempLine.IndexOf("private") = -1 Then
@@ -146,15 +144,15 @@ Public Class Form3
         ' is taken even when nothing is written.
         Call makeCopy(fileName, folderLocation & "\PHPDoc\orig\" & dateString)
 
-        Dim temp As String = ""
+        Dim indentation As String = ""
 
         If Not fileLineStringPure.IndexOf("function ") = -1 Then
             ' Keeps only the declaration's indentation. For example, "    public static function
             ' x(" gives four spaces. Every written comment line is prefixed with it.
-            temp = Regex.Match(fileLineStringPure, "^([\s]*)").Value
+            indentation = Regex.Match(fileLineStringPure, "^([\s]*)").Value
         ElseIf Not fileLineStringPure.IndexOf("var ") = -1 Then
-            temp = fileLineStringPure.Replace("private ", "")
-            temp = temp.Split("v")(0)
+            indentation = fileLineStringPure.Replace("private ", "")
+            indentation = indentation.Split("v")(0)
         End If
 
         Dim tempString As String = RichTextBox1.Text
@@ -168,30 +166,24 @@ Public Class Form3
             End If
 
             Dim tempStringArray As String() = Split(tempString, vbLf)
-            Dim arrayValue As String = ""
             Dim newTextBoxText As String = ""
+            Dim newBlock As String = ""
 
             For Each value As String In tempStringArray
 
                 If value.IndexOf("*") = -1 Then
-                    newTextBoxText = newTextBoxText & temp & "* " & value & vbLf
-                    arrayValue = arrayValue & "* " & value & vbLf
+                    newBlock = newBlock & indentation & "* " & value & vbLf
+                    newTextBoxText = newTextBoxText & "* " & value & vbLf
                 Else
-                    newTextBoxText = newTextBoxText & temp & value & vbLf
-                    arrayValue = arrayValue & value & vbLf
+                    newBlock = newBlock & indentation & value & vbLf
+                    newTextBoxText = newTextBoxText & value & vbLf
                 End If
             Next
 
-            If (temp & "*/" & vbLf).Length > 0 Then
-                newTextBoxText = Replace(newTextBoxText, temp & "*/" & vbLf, "") & temp & "*/" & vbLf
-            ElseIf (temp & "*/") Then
-                newTextBoxText = Replace(newTextBoxText, temp & "*/", "") & temp & "*/"
-            Else
-                newTextBoxText = Replace(newTextBoxText, "*/" & vbLf, "") & "*/" & vbLf
-            End If
+            newBlock = Replace(newBlock, indentation & "*/" & vbLf, "") & indentation & "*/" & vbLf
 
-            arrayValue = Replace(arrayValue, vbLf & "*/", "") & "*/"
-            RichTextBox1.Text = arrayValue
+            newTextBoxText = Replace(newTextBoxText, vbLf & "*/", "") & "*/"
+            RichTextBox1.Text = newTextBoxText
 
             Dim tempCounter As Integer = 1
             Dim fileString As String = ""
@@ -210,10 +202,10 @@ Public Class Form3
                     ' written after it, directly above the declaration.
                     If fileLineStart = fileLineEnd Then
                         fileString = fileString & line & vbLf
-                        fileString = fileString & newTextBoxText
+                        fileString = fileString & newBlock
 
                     Else
-                        fileString = fileString & newTextBoxText
+                        fileString = fileString & newBlock
                     End If
 
                 End If
@@ -225,7 +217,7 @@ Public Class Form3
             ' With no block before, the new block starts below the kept line.
             If fileLineStart = fileLineEnd Then fileLineStart = fileLineStart + 1
             fileLineEnd = fileLineStart
-            Dim tempTextboxArray As String() = Split(arrayValue, vbLf)
+            Dim tempTextboxArray As String() = Split(newTextBoxText, vbLf)
 
             For Each value As String In tempTextboxArray
                 fileLineEnd = fileLineEnd + 1
@@ -238,7 +230,7 @@ Public Class Form3
         End If
     End Sub
 
-    Private Sub close_Click(sender As Object, e As EventArgs) Handles closeBtn.Click
+    Private Sub closeBtn_Click(sender As Object, e As EventArgs) Handles closeBtn.Click
         Me.Close()
     End Sub
 
@@ -335,9 +327,8 @@ Public Class Form3
     Private Function baseName(ByVal fullName) As String
 
         Dim getBase As String() = Split(Replace(fullName, "/", "\"), "\")
-        Dim [myBase] As String = getBase(getBase.Length - 1)
 
-        baseName = [myBase]
+        Return getBase(getBase.Length - 1)
 
     End Function
 
@@ -353,13 +344,13 @@ Public Class Form3
 
     End Sub
 
-    Private Sub ListBox2_SelectedIndexChanged1(sender As Object, e As EventArgs) Handles ListBox2.SelectedIndexChanged
+    Private Sub ListBox2_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ListBox2.SelectedIndexChanged
         listboxItemSelected = ListBox2.SelectedItem.ToString
         help.Text = "Help @" & ListBox2.SelectedItem.ToString
 
     End Sub
 
-    Private Sub ListBox2_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ListBox2.MouseDoubleClick
+    Private Sub ListBox2_MouseDoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles ListBox2.MouseDoubleClick
 
         If ListBox2.SelectedItem Is Nothing Then
             Exit Sub
