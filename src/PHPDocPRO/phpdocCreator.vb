@@ -225,7 +225,6 @@ Public Class phpdocCreator
                 End If
             ElseIf isVar Then
                 If Not fullLine.IndexOf(";") = -1 Then isVar = False
-                Dim cid2 = fullLine.Replace(vbTab, "")
                 fullLine = phpColored(fullLine.Replace("""", "&quot;"))
                 lines = lines & "<div style=""padding-left:80px;"">" & fullLine & "</div>"
             ElseIf Not fullLine.IndexOf("function ") = -1 And fullLine.IndexOf("*") = -1 And fullLine.IndexOf(";") = -1 Then
@@ -326,20 +325,16 @@ Public Class phpdocCreator
     ''' a path ending in "\" gives an empty string.
     ''' </summary>
     Private Function baseName(ByVal fullName) As String
-        Dim returnMe As String
         Dim basePart() As String = Split(Replace(fullName, "/", "\"), "\")
-        returnMe = basePart(basePart.Length - 1)
-        Return returnMe
+        Return basePart(basePart.Length - 1)
     End Function
     ''' <summary>
     ''' This returns the text after the last dot of the base name. Example: "a.b.php" gives "php",
     ''' and a name with no dot is returned whole.
     ''' </summary>
     Private Function fileTagName(ByVal fullName) As String
-        Dim returnMe As String
         Dim basePart() As String = Split(baseName(fullName), ".")
-        returnMe = basePart(basePart.Length - 1)
-        Return returnMe
+        Return basePart(basePart.Length - 1)
     End Function
 End Class
 End Namespace
