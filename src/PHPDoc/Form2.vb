@@ -7,7 +7,7 @@ Public Class Form2
     Dim files As ArrayList = New ArrayList
     Dim foldersReaded As ArrayList = New ArrayList
     Public project As String
-    Dim CTC As phpdocCreator = New phpdocCreator
+    Dim creator As phpdocCreator = New phpdocCreator
     Dim linkAdded As Boolean = False
     Dim openedFileName As String = ""
     Dim folderLocation As String = ""
@@ -21,7 +21,7 @@ Public Class Form2
         ' The project's .txt file holds the project folder path, read as the whole file text.
         folderLocation = File.ReadAllText(projectSaveLocation & "\" & project & ".txt")
         Dim projectLocation As String = File.ReadAllText(projectSaveLocation & "\" & project & ".txt")
-        Dim nodeValue As Integer = 0
+        Dim parentIndex As Integer = 0
         ' The PHPDoc layout and images are set up only when the folder is missing. Stripping
         ' \bin\debug lets a debug build find the images in the source folder.
         If (Not Directory.Exists(projectLocation & "\PHPDoc")) Then
@@ -45,24 +45,24 @@ Public Class Form2
         For Each folder In folders
             Dim nodeName As String = baseName(folder(0))
             Dim folderTag = folder(4)
-            Dim nodeImage As Integer = folder(1)
-            Dim folderLocation As String = folder(2)
-            Dim keyNum As Integer = folder(3)
+            Dim nodeLevel As Integer = folder(1)
+            Dim nodeType As String = folder(2)
+            Dim siblingIndex As Integer = folder(3)
             Dim nodeToAdd As TreeNode = New TreeNode(nodeName)
-            ' nodeValue keeps the tree index of the latest top-level folder. keyNum equals that
+            ' parentIndex keeps the tree index of the latest top-level folder. siblingIndex equals that
             ' index because top-level folders are added first, in scan order, and PHPDoc is
             ' skipped without counting. Each level-1 entry follows its parent because readFolders
             ' recurses right after adding the parent.
-            If (folderLocation = "dir") And (nodeImage = 0) Then
-                nodeValue = keyNum
+            If (nodeType = "dir") And (nodeLevel = 0) Then
+                parentIndex = siblingIndex
             End If
-            If (nodeImage = 0) Then
+            If (nodeLevel = 0) Then
                 nodeToAdd.Tag = folderTag
                 TreeView1.Nodes.Add(nodeToAdd)
             Else
-                If (nodeImage = 1) Then
+                If (nodeLevel = 1) Then
                     nodeToAdd.Tag = folderTag
-                    TreeView1.Nodes(nodeValue).Nodes.Add(nodeToAdd)
+                    TreeView1.Nodes(parentIndex).Nodes.Add(nodeToAdd)
                 End If
             End If
         Next
@@ -112,7 +112,6 @@ Public Class Form2
         ' panel content.
         If baseName(fileLoc).IndexOf(".") <> -1 And fileLoc.Length > 1 And Not Directory.Exists(fileLoc) Then
             Dim Y As Integer = 18
-            Dim X As Integer = 1
             For Each line As String In File.ReadLines(fileLoc)
 
                 ' A class line must contain "class " and "{" but no "(". A function line needs
@@ -130,7 +129,6 @@ Public Class Form2
                 End If
 
 
-                X = X + 1
             Next
 
             ' Files with no class or function lines are shown as editable text, and only then is
@@ -198,9 +196,9 @@ Public Class Form2
     Public Sub LinkLabel_Click(ByVal sender As Object, ByVal e As EventArgs)
         Dim lnkLbl As LinkLabel = DirectCast(sender, LinkLabel)
         ' LinkData is "path;declaration", as built in AfterSelect.
-        Dim func As String() = Split(lnkLbl.Links(0).LinkData, ";")
-        Form3.fileName = func(0)
-        Form3.fileLineString = func(1)
+        Dim linkData As String() = Split(lnkLbl.Links(0).LinkData, ";")
+        Form3.fileName = linkData(0)
+        Form3.fileLineString = linkData(1)
         Form3.folderLocation = File.ReadAllText(projectSaveLocation & "\" & project & ".txt")
         Form3.ShowDialog()
     End Sub
@@ -276,12 +274,11 @@ Public Class Form2
         Dim myStrings() As String
         ' With no backslash, the whole string is returned.
         myStrings = Split(fullName, "\")
-        Dim fileName As String = myStrings(myStrings.Length - 1)
-        Return fileName
+        Return myStrings(myStrings.Length - 1)
     End Function
     Private Sub createDocument_Click(sender As Object, e As EventArgs) Handles createDocument.Click
-        CTC.projectLocation = File.ReadAllText(projectSaveLocation & "\" & project & ".txt")
-        CTC.docCreator()
+        creator.projectLocation = File.ReadAllText(projectSaveLocation & "\" & project & ".txt")
+        creator.docCreator()
     End Sub
 
     Private Sub LinkLabel1_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked

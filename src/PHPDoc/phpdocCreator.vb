@@ -304,7 +304,6 @@ Public Class phpdocCreator
     Private Function baseName(ByVal fullName) As String
         Dim names As String() = Split(fullName, "\")
         baseName = names(names.Length - 1)
-        Exit Function
     End Function
 End Class
 End Namespace
