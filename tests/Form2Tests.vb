@@ -128,6 +128,11 @@ Public Class Form2Tests
             Next
             Assert.Equal("second", File.ReadAllText(util))
             Assert.Equal("<?php" & vbLf & "$x = 1;" & vbLf, File.ReadAllText(backup))
+            form.TreeView1.SelectedNode = NodeAt(form, "index.php")
+            form.RichTextBox1.Text = "top"
+            form.btnSave.PerformClick()
+            Assert.Equal("top", File.ReadAllText(project.PathOf("index.php")))
+            Assert.Equal("<?php" & vbLf & "echo 'hello';" & vbLf, File.ReadAllText(project.PathOf("PHPDoc", "orig", Date.Now.ToString("dd.MM.yyyy"), "index.php")))
         End Using
     End Sub
 

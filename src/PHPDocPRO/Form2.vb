@@ -361,7 +361,7 @@ Public Class Form2
     ''' </summary>
     Private Sub makeCopy(fileToCopy As String, sDestination As String)
         Dim newFolder As String = fileToCopy.Remove(fileToCopy.Length - baseName(fileToCopy).Length - 1)
-        newFolder = Replace(Replace(newFolder, folderLocation, ""), ":", "")
+        newFolder = Replace(newFolder, folderLocation, "").Replace(":", "")
         Dim createFolder As String = ""
         For Each folderName In newFolder.Split("\")
             If folderName.Length > 0 Then
